@@ -416,8 +416,8 @@ Public Class H2Map
             MapReader.Close()
 
             ComboBox1.Items.Clear()
-            ' Lists chunks 1 to count - 1; a count of 0 or 1 adds nothing.
-            For I03 = 1 To (Me.ReflexiveChunkCount - 1)
+            ' Lists chunks 0 to count - 1.
+            For I03 = 0 To (Me.ReflexiveChunkCount - 1)
                 ComboBox1.Items.Add(I03)
             Next
         End Sub
