@@ -20,6 +20,8 @@ Public Class Form1
         Map.MapLocation = FileName
         Map.LoadH2Map()
         Map.LoadIntoTreeView(TreeView1, ProgressBar1)
+        ' The tree may select its root while it loads, and that fills the list box already.
+        ListBox1.Items.Clear()
         Map.LoadIntoListBox(ListBox1, ProgressBar1)
     End Sub
 

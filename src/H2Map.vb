@@ -50,99 +50,102 @@ Public Class H2Map
                   (New IO.FileStream(Me.MapLocation, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.Read))
 
 
-            MapReader.BaseStream.Position = &H8
-            Me.mapSize = MapReader.ReadInt32
+            Try
+                MapReader.BaseStream.Position = &H8
+                Me.mapSize = MapReader.ReadInt32
 
-            MapReader.BaseStream.Position = &H10
-            Me.indexOffset = MapReader.ReadInt32
-            Me.indexSize = MapReader.ReadInt32
-            Me.metaSize = MapReader.ReadInt32
+                MapReader.BaseStream.Position = &H10
+                Me.indexOffset = MapReader.ReadInt32
+                Me.indexSize = MapReader.ReadInt32
+                Me.metaSize = MapReader.ReadInt32
 
-            MapReader.BaseStream.Position = &H2C4
-            Me.fileTableOffset = MapReader.ReadInt32
+                MapReader.BaseStream.Position = &H2C4
+                Me.fileTableOffset = MapReader.ReadInt32
 
-            MapReader.BaseStream.Position = &H2D0
-            Me.Signature = MapReader.ReadInt32
+                MapReader.BaseStream.Position = &H2D0
+                Me.Signature = MapReader.ReadInt32
 
-            'Map Name
-            MapReader.BaseStream.Position = &H198
-            ' Starts as a space so the loop runs at least once. The closing null is not appended,
-            ' and the text is added to whatever mapName already holds, so CloseHalo2Map must clear
-            ' it before another load.
-            Dim currentchar As Char = " "
-            Do Until currentchar = vbNullChar
-                currentchar = MapReader.ReadChar
-                If currentchar <> vbNullChar Then
-                    Me.mapName = Me.mapName & currentchar
-                End If
-            Loop
-
-            'Secnario path
-            MapReader.BaseStream.Position = &H1BC
-            currentchar = " "
-            Do Until currentchar = vbNullChar
-                currentchar = MapReader.ReadChar
-                If currentchar <> vbNullChar Then
-                    Me.ScenarioPath = Me.ScenarioPath & currentchar
-                End If
-            Loop
-
-            'Go to index
-            MapReader.BaseStream.Position = Me.indexOffset
-
-            Me.primaryMagicConstantMagic = MapReader.ReadInt32
-            MapReader.BaseStream.Position += 4
-            Me.objectIndexOffset = MapReader.ReadInt32
-
-            'Go to object count
-            MapReader.BaseStream.Position += 12
-            Me.objectCount = MapReader.ReadInt32
-
-            'Get the offset to the start of our tag class list
-            Dim TagClassListStart As Int64
-            ' Example: indexOffset 0x1000, objectIndexOffset 0x80000120, primary value 0x80000000
-            ' gives 0x1000 + 32 + 0x120 = 0x1140.
-            TagClassListStart = indexOffset + 32 + (Me.objectIndexOffset - Me.primaryMagicConstantMagic)
-
-            ' Entries fill slots 1 to objectCount; slot 0 stays default and is never read from the
-            ' file.
-            ReDim H2Tag(objectCount + 1)
-
-            MapReader.BaseStream.Position = TagClassListStart
-            For I01 = 1 To Me.objectCount
-                ' Each index entry is 16 bytes: class, ID, offset and size. The class characters
-                ' are stored reversed, so StrReverse restores reading order.
-                H2Tag(I01).TagClass = StrReverse(New String(MapReader.ReadChars(4)))
-                H2Tag(I01).TagID = MapReader.ReadInt32
-                H2Tag(I01).MetaOffset = MapReader.ReadInt32
-                H2Tag(I01).MetaSize = MapReader.ReadInt32
-            Next
-
-            ' Takes the first tag's meta as starting right after the index. Example: stored offset
-            ' 0x80004000 with the index at 0x1000, size 0x2000, gives 0x80001000. Subtracting it
-            ' below turns stored offsets into file offsets.
-            Me.mapMagic = Me.H2Tag(1).MetaOffset - (Me.indexOffset + Me.indexSize)
-            Me.mapSecondaryMagic = Me.primaryMagicConstantMagic - Me.indexOffset - 32
-
-            For I01 = 1 To Me.objectCount
-                Me.H2Tag(I01).MetaOffset = (Me.H2Tag(I01).MetaOffset - Me.mapMagic)
-            Next
-
-            MapReader.BaseStream.Position = Me.fileTableOffset
-            Dim readchar As Char
-            For I02 = 1 To Me.objectCount
-                readchar = " "
-                Do Until readchar = vbNullChar
-                    readchar = MapReader.ReadChar
-                    ' Unlike the name fields, the closing null is kept in TagPath. Paths passed to
-                    ' FindTagIndexByPath must carry it too, as the ones put in the tree and lists
-                    ' do.
-                    Me.H2Tag(I02).TagPath = Me.H2Tag(I02).TagPath & readchar
+                'Map Name
+                MapReader.BaseStream.Position = &H198
+                ' Starts as a space so the loop runs at least once. The closing null is not appended,
+                ' and the text is added to whatever mapName already holds, so CloseHalo2Map must clear
+                ' it before another load.
+                Dim currentchar As Char = " "
+                Do Until currentchar = vbNullChar
+                    currentchar = MapReader.ReadChar
+                    If currentchar <> vbNullChar Then
+                        Me.mapName = Me.mapName & currentchar
+                    End If
                 Loop
-            Next
 
-            'All done close the file and set a we loaded the map flag
-            MapReader.Close()
+                'Secnario path
+                MapReader.BaseStream.Position = &H1BC
+                currentchar = " "
+                Do Until currentchar = vbNullChar
+                    currentchar = MapReader.ReadChar
+                    If currentchar <> vbNullChar Then
+                        Me.ScenarioPath = Me.ScenarioPath & currentchar
+                    End If
+                Loop
+
+                'Go to index
+                MapReader.BaseStream.Position = Me.indexOffset
+
+                Me.primaryMagicConstantMagic = MapReader.ReadInt32
+                MapReader.BaseStream.Position += 4
+                Me.objectIndexOffset = MapReader.ReadInt32
+
+                'Go to object count
+                MapReader.BaseStream.Position += 12
+                Me.objectCount = MapReader.ReadInt32
+
+                'Get the offset to the start of our tag class list
+                Dim TagClassListStart As Int64
+                ' Example: indexOffset 0x1000, objectIndexOffset 0x80000120, primary value 0x80000000
+                ' gives 0x1000 + 32 + 0x120 = 0x1140.
+                TagClassListStart = indexOffset + 32 + (Me.objectIndexOffset - Me.primaryMagicConstantMagic)
+
+                ' Entries fill slots 1 to objectCount; slot 0 stays default and is never read from the
+                ' file.
+                ReDim H2Tag(objectCount + 1)
+
+                MapReader.BaseStream.Position = TagClassListStart
+                For I01 = 1 To Me.objectCount
+                    ' Each index entry is 16 bytes: class, ID, offset and size. The class characters
+                    ' are stored reversed, so StrReverse restores reading order.
+                    H2Tag(I01).TagClass = StrReverse(New String(MapReader.ReadChars(4)))
+                    H2Tag(I01).TagID = MapReader.ReadInt32
+                    H2Tag(I01).MetaOffset = MapReader.ReadInt32
+                    H2Tag(I01).MetaSize = MapReader.ReadInt32
+                Next
+
+                ' Takes the first tag's meta as starting right after the index. Example: stored offset
+                ' 0x80004000 with the index at 0x1000, size 0x2000, gives 0x80001000. Subtracting it
+                ' below turns stored offsets into file offsets.
+                Me.mapMagic = Me.H2Tag(1).MetaOffset - (Me.indexOffset + Me.indexSize)
+                Me.mapSecondaryMagic = Me.primaryMagicConstantMagic - Me.indexOffset - 32
+
+                For I01 = 1 To Me.objectCount
+                    Me.H2Tag(I01).MetaOffset = (Me.H2Tag(I01).MetaOffset - Me.mapMagic)
+                Next
+
+                MapReader.BaseStream.Position = Me.fileTableOffset
+                Dim readchar As Char
+                For I02 = 1 To Me.objectCount
+                    readchar = " "
+                    Do Until readchar = vbNullChar
+                        readchar = MapReader.ReadChar
+                        ' Unlike the name fields, the closing null is kept in TagPath. Paths passed to
+                        ' FindTagIndexByPath must carry it too, as the ones put in the tree and lists
+                        ' do.
+                        Me.H2Tag(I02).TagPath = Me.H2Tag(I02).TagPath & readchar
+                    Loop
+                Next
+
+            Finally
+                'All done close the file and set a we loaded the map flag
+                MapReader.Close()
+            End Try
             Me.MapLoaded = True
         End Sub
 
@@ -267,92 +270,100 @@ Public Class H2Map
             MapReader = New System.IO.BinaryReader _
                   (New System.IO.FileStream(Me.MapLocation, System.IO.FileMode.Open, System.IO.FileAccess.Read, System.IO.FileShare.Read))
 
-            MapReader.BaseStream.Position = metaOffset
-            seekoneleft = False
-            For I01 = 0 To metaSize - 4 Step 4
-                ' After a hit, this read starts 8 bytes past it, so the ID just matched is not
-                ' read again as a class.
-                If seekoneleft = True Then
-                    MapReader.BaseStream.Position = (metaOffset + I01) + 4
-                    seekoneleft = False
-                Else
-                    MapReader.BaseStream.Position = metaOffset + I01
-                End If
-                Dim tagClass As String = New String(MapReader.ReadChars(4))
-                tagClass = StrReverse(tagClass)
-                Dim tagID As Int32 = MapReader.ReadInt32
-
-
-                ' Starts at slot 0. That slot is never filled from the file; see the empty-path
-                ' check below.
-                For tagIndexer = 0 To Me.objectCount
-                    If tagID = Me.H2Tag(tagIndexer).TagID And tagClass = Me.H2Tag(tagIndexer).TagClass Then
-                        ' Position - 8 is the start of the class and ID pair just read.
-                        Me.H2Dependancy(Me.H2DependancyCount).OffsetFound = MapReader.BaseStream.Position - 8
-                        Me.H2Dependancy(Me.H2DependancyCount).TagClass = tagClass
-                        Me.H2Dependancy(Me.H2DependancyCount).TagID = tagID
-                        Me.H2Dependancy(Me.H2DependancyCount).TagPath = Me.H2Tag(tagIndexer).TagPath
-                        Me.H2DependancyCount += 1
-                        seekoneleft = True
-                        Exit For
-                    ElseIf Hex(tagID) = "FFFFFFFF" And tagClass = Me.H2Tag(tagIndexer).TagClass Then
-                        Me.H2Dependancy(Me.H2DependancyCount).OffsetFound = MapReader.BaseStream.Position - 8
-                        Me.H2Dependancy(Me.H2DependancyCount).TagClass = tagClass
-                        Me.H2Dependancy(Me.H2DependancyCount).TagID = tagID
-                        Me.H2Dependancy(Me.H2DependancyCount).TagPath = "Null"
-                        Me.H2DependancyCount += 1
-                        seekoneleft = True
-                        Exit For
-                    ElseIf tagID = Me.H2Tag(tagIndexer).TagID And tagClass <> Me.H2Tag(tagIndexer).TagClass Then
-                        ' Only slot 0 has an empty path. A zero ID would match it here, and this
-                        ' ends the search for that word.
-                        If Me.H2Tag(tagIndexer).TagPath = "" Then
-                            Exit For
-                        End If
-
-                        Me.H2LoneID(Me.H2LoneIDCount).OffsetFound = MapReader.BaseStream.Position - 8
-                        Me.H2LoneID(Me.H2LoneIDCount).TagID = tagID
-                        Me.H2LoneID(Me.H2LoneIDCount).TagClass = Me.H2Tag(tagIndexer).TagClass
-                        Me.H2LoneID(Me.H2LoneIDCount).TagPath = Me.H2Tag(tagIndexer).TagPath
-                        Me.H2LoneIDCount += 1
-                        seekoneleft = True
-                        Exit For
-
+            Try
+                MapReader.BaseStream.Position = metaOffset
+                seekoneleft = False
+                For I01 = 0 To metaSize - 4 Step 4
+                    ' After a hit, this read starts 8 bytes past it, so the ID just matched is not
+                    ' read again as a class.
+                    If seekoneleft = True Then
+                        MapReader.BaseStream.Position = (metaOffset + I01) + 4
+                        seekoneleft = False
+                    Else
+                        MapReader.BaseStream.Position = metaOffset + I01
                     End If
+                    ' A class and ID pair takes 8 bytes. The pass ends where one no longer fits in
+                    ' the tag, so a tag at the end of the file is not read past it.
+                    If MapReader.BaseStream.Position + 8 > metaOffset + metaSize Then
+                        Exit For
+                    End If
+                    Dim tagClass As String = New String(MapReader.ReadChars(4))
+                    tagClass = StrReverse(tagClass)
+                    Dim tagID As Int32 = MapReader.ReadInt32
+
+
+                    ' Starts at slot 0. That slot is never filled from the file; see the empty-path
+                    ' check below.
+                    For tagIndexer = 0 To Me.objectCount
+                        If tagID = Me.H2Tag(tagIndexer).TagID And tagClass = Me.H2Tag(tagIndexer).TagClass Then
+                            ' Position - 8 is the start of the class and ID pair just read.
+                            Me.H2Dependancy(Me.H2DependancyCount).OffsetFound = MapReader.BaseStream.Position - 8
+                            Me.H2Dependancy(Me.H2DependancyCount).TagClass = tagClass
+                            Me.H2Dependancy(Me.H2DependancyCount).TagID = tagID
+                            Me.H2Dependancy(Me.H2DependancyCount).TagPath = Me.H2Tag(tagIndexer).TagPath
+                            Me.H2DependancyCount += 1
+                            seekoneleft = True
+                            Exit For
+                        ElseIf Hex(tagID) = "FFFFFFFF" And tagClass = Me.H2Tag(tagIndexer).TagClass Then
+                            Me.H2Dependancy(Me.H2DependancyCount).OffsetFound = MapReader.BaseStream.Position - 8
+                            Me.H2Dependancy(Me.H2DependancyCount).TagClass = tagClass
+                            Me.H2Dependancy(Me.H2DependancyCount).TagID = tagID
+                            Me.H2Dependancy(Me.H2DependancyCount).TagPath = "Null"
+                            Me.H2DependancyCount += 1
+                            seekoneleft = True
+                            Exit For
+                        ElseIf tagID = Me.H2Tag(tagIndexer).TagID And tagClass <> Me.H2Tag(tagIndexer).TagClass Then
+                            ' Only slot 0 has an empty path. A zero ID would match it here, and this
+                            ' ends the search for that word.
+                            If Me.H2Tag(tagIndexer).TagPath = "" Then
+                                Exit For
+                            End If
+
+                            Me.H2LoneID(Me.H2LoneIDCount).OffsetFound = MapReader.BaseStream.Position - 8
+                            Me.H2LoneID(Me.H2LoneIDCount).TagID = tagID
+                            Me.H2LoneID(Me.H2LoneIDCount).TagClass = Me.H2Tag(tagIndexer).TagClass
+                            Me.H2LoneID(Me.H2LoneIDCount).TagPath = Me.H2Tag(tagIndexer).TagPath
+                            Me.H2LoneIDCount += 1
+                            seekoneleft = True
+                            Exit For
+
+                        End If
+                    Next
+
+                    ProgressBar1.Value += 4
                 Next
 
-                ProgressBar1.Value += 4
-            Next
+                MapReader.BaseStream.Position = metaOffset
+                For I01 = 0 To metaSize - 4 Step 4
+                    MapReader.BaseStream.Position = metaOffset + I01
+                    ' Example: magic 0x80000000, meta at 0x5000 with size 0x100, and a word holding
+                    ' 0x80005040 gives 0x5040. That is inside the tag, so the word before it is read
+                    ' as the chunk count.
+                    Dim offset As Int64 = (MapReader.ReadInt32 - Me.mapMagic)
+                    If offset >= metaOffset And offset <= metaOffset + metaSize Then
 
-            MapReader.BaseStream.Position = metaOffset
-            For I01 = 0 To metaSize - 4 Step 4
-                MapReader.BaseStream.Position = metaOffset + I01
-                ' Example: magic 0x80000000, meta at 0x5000 with size 0x100, and a word holding
-                ' 0x80005040 gives 0x5040. That is inside the tag, so the word before it is read
-                ' as the chunk count.
-                Dim offset As Int64 = (MapReader.ReadInt32 - Me.mapMagic)
-                If offset >= metaOffset And offset <= metaOffset + metaSize Then
+                        MapReader.BaseStream.Position = (metaOffset + I01) - 4
+                        Dim ChunkCount As Int32 = MapReader.ReadInt32
 
-                    MapReader.BaseStream.Position = (metaOffset + I01) - 4
-                    Dim ChunkCount As Int32 = MapReader.ReadInt32
+                        Me.H2Reflexive(Me.H2ReflexiveCount).Location = metaOffset + I01 - 4
+                        Me.H2Reflexive(Me.H2ReflexiveCount).ChunkCount = ChunkCount
+                        Me.H2Reflexive(Me.H2ReflexiveCount).Translation = offset
+                        Me.H2ReflexiveCount += 1
+                    End If
+                    ProgressBar1.Value += 4
+                Next
 
-                    Me.H2Reflexive(Me.H2ReflexiveCount).Location = metaOffset + I01 - 4
-                    Me.H2Reflexive(Me.H2ReflexiveCount).ChunkCount = ChunkCount
-                    Me.H2Reflexive(Me.H2ReflexiveCount).Translation = offset
-                    Me.H2ReflexiveCount += 1
-                End If
-                ProgressBar1.Value += 4
-            Next
-
-            ' Turns the counts into totals. ReDim Preserve then trims each array to count + 1
-            ' slots, with slot 0 unused.
-            Me.H2DependancyCount = (Me.H2DependancyCount - 1)
-            Me.H2LoneIDCount = (Me.H2LoneIDCount - 1)
-            Me.H2ReflexiveCount = (Me.H2ReflexiveCount - 1)
-            ReDim Preserve Me.H2Dependancy(Me.H2DependancyCount)
-            ReDim Preserve Me.H2LoneID(Me.H2LoneIDCount)
-            ReDim Preserve Me.H2Reflexive(Me.H2ReflexiveCount)
-            MapReader.Close()
+                ' Turns the counts into totals. ReDim Preserve then trims each array to count + 1
+                ' slots, with slot 0 unused.
+                Me.H2DependancyCount = (Me.H2DependancyCount - 1)
+                Me.H2LoneIDCount = (Me.H2LoneIDCount - 1)
+                Me.H2ReflexiveCount = (Me.H2ReflexiveCount - 1)
+                ReDim Preserve Me.H2Dependancy(Me.H2DependancyCount)
+                ReDim Preserve Me.H2LoneID(Me.H2LoneIDCount)
+                ReDim Preserve Me.H2Reflexive(Me.H2ReflexiveCount)
+            Finally
+                MapReader.Close()
+            End Try
             ProgressBar1.Value = 0
         End Sub
 
@@ -405,7 +416,7 @@ Public Class H2Map
             Dim metaOffset As Int64 = Me.H2Tag(TagIndex).MetaOffset
 
             Dim MapReader As New IO.BinaryReader _
-            (New IO.FileStream(Me.MapLocation, IO.FileMode.Open, IO.FileAccess.ReadWrite, IO.FileShare.ReadWrite))
+            (New IO.FileStream(Me.MapLocation, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.ReadWrite))
 
 
             ' Offset is relative to the tag's meta start. It points at a chunk count followed by a
