@@ -26,7 +26,7 @@ Public Class H2Map
         Dim fileTableOffset As Int64
 
         'Extra data for index loading
-        Dim primaryMagicConstantMagic As Int64
+        Dim primaryMagic As Int64
         Dim objectIndexOffset As Int64
         Dim objectCount As Int64
 
@@ -91,7 +91,7 @@ Public Class H2Map
                 'Go to index
                 MapReader.BaseStream.Position = Me.indexOffset
 
-                Me.primaryMagicConstantMagic = MapReader.ReadInt32
+                Me.primaryMagic = MapReader.ReadInt32
                 MapReader.BaseStream.Position += 4
                 Me.objectIndexOffset = MapReader.ReadInt32
 
@@ -103,7 +103,7 @@ Public Class H2Map
                 Dim TagClassListStart As Int64
                 ' Example: indexOffset 0x1000, objectIndexOffset 0x80000120, primary value 0x80000000
                 ' gives 0x1000 + 32 + 0x120 = 0x1140.
-                TagClassListStart = indexOffset + 32 + (Me.objectIndexOffset - Me.primaryMagicConstantMagic)
+                TagClassListStart = indexOffset + 32 + (Me.objectIndexOffset - Me.primaryMagic)
 
                 ' Entries fill slots 1 to objectCount; slot 0 stays default and is never read from the
                 ' file.
@@ -123,7 +123,7 @@ Public Class H2Map
                 ' 0x80004000 with the index at 0x1000, size 0x2000, gives 0x80001000. Subtracting it
                 ' below turns stored offsets into file offsets.
                 Me.mapMagic = Me.H2Tag(1).MetaOffset - (Me.indexOffset + Me.indexSize)
-                Me.mapSecondaryMagic = Me.primaryMagicConstantMagic - Me.indexOffset - 32
+                Me.mapSecondaryMagic = Me.primaryMagic - Me.indexOffset - 32
 
                 For I01 = 1 To Me.objectCount
                     Me.H2Tag(I01).MetaOffset = (Me.H2Tag(I01).MetaOffset - Me.mapMagic)
@@ -471,7 +471,7 @@ Public Class H2Map
             Me.indexSize = Nothing
             Me.metaSize = Nothing
             Me.fileTableOffset = Nothing
-            Me.primaryMagicConstantMagic = Nothing
+            Me.primaryMagic = Nothing
             Me.objectIndexOffset = Nothing
             Me.objectCount = Nothing
 
